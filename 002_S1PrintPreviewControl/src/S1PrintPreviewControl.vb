@@ -50,7 +50,7 @@ Public Class S1PrintPreviewControl
     ''' <param name="e">An EventArgs containing event data.</param>
     Public Event BusyStateChanged(ByVal sender As Object, ByVal e As System.EventArgs)
 
-    Private Sub C1PrintDocument_BusyStateChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub C1PrintDocument_BusyStateChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles m_PrintDocument.BusyStateChanged
 
         ' The original sender is passed on, so listeners see the document rather than this
         ' control.
@@ -167,6 +167,7 @@ Public Class S1PrintPreviewControl
             ' PM prints m_PrintDocument, not PD. PD only serves to supply page bounds for the
             ' dialog.
             Dim PM As New C1.C1Preview.C1PrintManager
+            AddHandler PM.LongOperation, AddressOf pm_LongOperation
             Dim PD As New System.Drawing.Printing.PrintDocument
             Dim startPage As Integer = 0
             Dim endPage As Integer = 3
@@ -422,6 +423,7 @@ Public Class S1PrintPreviewControl
                 If outlineView IsNot Nothing Then
                     AddHandler outlineView.AfterSelect, AddressOf HandleOutlineAfterSelect
                 End If
+                AddHandler .PreviewPane.Paint, AddressOf C1PrintPreviewControl_PreviewPane_Paint
             End With
 
         Catch ex As Exception
@@ -574,6 +576,7 @@ Public Class S1PrintPreviewControl
             Return m_PrintDocument
         End Get
         Set(ByVal Value As S1PrintDocument)
+            m_PrintDocument = Value
             Me.C1PrintPreviewControl.Document = Value
         End Set
     End Property
