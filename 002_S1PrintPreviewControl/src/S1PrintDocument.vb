@@ -6,6 +6,7 @@ Public Class S1PrintDocument
     Private m_Graphics As Drawing.Graphics
     Private m_Restricted As Boolean
     Private m_roLineNumber As RenderObject
+    Private m_PrinterSettings As New Drawing.Printing.PrinterSettings
 
 
     ''' <summary>
@@ -17,7 +18,7 @@ Public Class S1PrintDocument
 
         If IsNumeric(Value) Then
             Return Drawing.ColorTranslator.FromWin32(CInt(Value))
-        ElseIf Value Like "[a-zA-Z]" Then
+        ElseIf Value Like "[a-zA-Z]*" Then
             Return Drawing.Color.FromName(Value)
         ElseIf Value.StartsWith("#") Then
             Return Drawing.ColorTranslator.FromHtml(CStr(Value))
@@ -176,13 +177,13 @@ Public Class S1PrintDocument
         Get
             Dim prtset As Drawing.Printing.PrinterSettings
 
-            prtset = New Drawing.Printing.PrinterSettings
-            Return prtset.PrintFileName
+            prtset = m_PrinterSettings
+            Return prtset.PrinterName
         End Get
         Set(ByVal Value As String)
             Dim prtset As Drawing.Printing.PrinterSettings
 
-            prtset = New Drawing.Printing.PrinterSettings
+            prtset = m_PrinterSettings
             prtset.PrinterName = Value
         End Set
     End Property

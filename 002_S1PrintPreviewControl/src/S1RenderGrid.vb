@@ -270,11 +270,12 @@ Public Class S1RenderGrid
         Dim lngColumnIndex As Integer
         ' find starting row
         Dim lngStartRow As Integer = MyBase.Rows.Count
+        Dim lngStartColumn As Integer = CurrentColumnIndex
         Dim r As C1.C1Preview.RenderText
 
         For lngRowIndex = lngStartRow To lngStartRow + ringCells.Length - 1
-            rowCells = Data.Split("|"c)
-            For lngColumnIndex = CurrentColumnIndex To rowCells.Length - 1
+            rowCells = ringCells(lngRowIndex - lngStartRow).Split("|"c)
+            For lngColumnIndex = lngStartColumn To rowCells.Length - 1
                 r = New RenderText(rowCells(lngColumnIndex), Me.TextStyle)
                 If Me.Cells(lngRowIndex, lngColumnIndex).Style.TextAlignHorz = C1.C1Preview.AlignHorzEnum.Left Then
                     r.Style.Padding.Left = "2pt"
