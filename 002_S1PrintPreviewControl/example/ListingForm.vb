@@ -28,12 +28,13 @@ Public Class ListingForm
         For i As Integer = 0 To lines.Length - 1
             Dim level As Integer = IndentLevel(lines(i))
             Dim nextLevel As Integer = If(i + 1 < lines.Length, IndentLevel(lines(i + 1)), 0)
+            Dim opens As Boolean = nextLevel > level AndAlso lines(i).Trim() <> ""
             listing.CurrentIndentLevel = level
             listing.CurrentLineConnectionType = If(nextLevel > level, LineConnectionType.Open, If(nextLevel < level, LineConnectionType.Close, LineConnectionType.None))
             listing.RenderLineNumber(i + 1)
-            If nextLevel > level Then listing.RenderOutlineMarker()
+            If opens Then listing.RenderOutlineMarker()
             Dim line As C1.C1Preview.RenderObject = listing.AppendText(lines(i).Trim())
-            If nextLevel > level Then doc.Outlines.Add(New C1.C1Preview.OutlineNode(lines(i).Trim(), line))
+            If opens Then doc.Outlines.Add(New C1.C1Preview.OutlineNode(lines(i).Trim(), line))
             listing.NewLine()
         Next
         listing.Generate()

@@ -96,7 +96,7 @@ Namespace C1Preview
         End Sub
     End Class
 
-    ''' <summary>The layout comes into force from the next page on.</summary>
+    ''' <summary>The layout comes into force from the next page on, or from this one while it is empty.</summary>
     Public Class LayoutChangeNoBreak
         Inherits LayoutChangeBase
 
@@ -284,12 +284,13 @@ Namespace C1Preview
         Private Sub Flow(ByVal children As IEnumerable(Of RenderObject), ByVal x As Double, ByVal width As Double)
             For Each ro As RenderObject In children
                 Dim change As LayoutChangeBase = ro.LayoutChangeBefore
-                If TypeOf change Is LayoutChangeNewPage Then
+                ' A layout change starts a new page if it says so; else it waits for the next page,
+                ' unless nothing of the body stands on this one yet.
+                If change IsNot Nothing Then
                     m_Pending = change.PageLayout
+                    Dim renew As Boolean = TypeOf change Is LayoutChangeNewPage OrElse Not m_PageUsed
                     If Not m_PageUsed Then DropUnusedPage()
-                    NewPage()
-                ElseIf change IsNot Nothing Then
-                    m_Pending = change.PageLayout
+                    If renew Then NewPage()
                 End If
                 If ro.BreakBefore = BreakEnum.Page AndAlso m_PageUsed Then NewPage()
                 Dim firstPage As Integer = Pages.Count - 1
