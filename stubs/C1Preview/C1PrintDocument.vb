@@ -32,7 +32,7 @@ Namespace C1Preview
             End Get
         End Property
 
-        Public ReadOnly Property Height() As Unit
+        Friend ReadOnly Property Height() As Unit
             Get
                 Return New Unit(Paper().Height, UnitTypeEnum.Millimeter)
             End Get

@@ -17,8 +17,8 @@ Namespace C1Preview
 
     ''' <summary>Pages from one number to another, counted from 1.</summary>
     Public Class OutputRange
-        Public ReadOnly Property FromPage As Integer
-        Public ReadOnly Property ToPage As Integer
+        Friend ReadOnly Property FromPage As Integer
+        Friend ReadOnly Property ToPage As Integer
 
         Public Sub New(ByVal fromPage As Integer, ByVal toPage As Integer)
             Me.FromPage = fromPage

@@ -221,8 +221,8 @@ Namespace C1Preview
 
     ''' <summary>A run of text in a paragraph, in its own style.</summary>
     Public Class ParagraphText
-        Public Property Text As String
-        Public Property Style As Style
+        Friend ReadOnly Text As String
+        Friend ReadOnly Style As Style
 
         Public Sub New(ByVal text As String, ByVal style As Style)
             Me.Text = text
@@ -395,7 +395,7 @@ Namespace C1Preview
         Public Property PageIndex As Integer
         Public Property Bounds As RectangleD
         Public Property Document As C1PrintDocument
-        Public Property RenderObject As RenderObject
+        Friend RenderObject As RenderObject
 
         Public ReadOnly Property BoundsOnPage() As RectangleD
             Get
@@ -414,7 +414,6 @@ Namespace C1Preview
 
     ''' <summary>An image kept once in a document's dictionary.</summary>
     Public Class DictionaryImage
-        Public Property Image As Image
     End Class
 
 End Namespace

@@ -157,7 +157,7 @@ Namespace C1Preview
         Private ReadOnly m_Cells As New List(Of TableCell)
         Friend ReadOnly Groups As New List(Of TableVectorGroup)
         Friend ReadOnly Table As RenderTable
-        Public ReadOnly Property Style As New Style
+        Friend ReadOnly Property Style As New Style
         Public Property CanSplit As Boolean
 
         Friend Sub New(ByVal table As RenderTable)

@@ -51,7 +51,7 @@ Namespace C1Preview
             End Get
         End Property
 
-        Public Property Font() As Font
+        Friend Property Font() As Font
             Get
                 Return GetValue(Of Font)("Font", True, DefaultFont)
             End Get

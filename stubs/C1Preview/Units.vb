@@ -51,18 +51,6 @@ Namespace C1Preview
             End If
         End Sub
 
-        Public ReadOnly Property Value() As Double
-            Get
-                Return m_Value
-            End Get
-        End Property
-
-        Public ReadOnly Property UnitType() As UnitTypeEnum
-            Get
-                Return m_Type
-            End Get
-        End Property
-
         ''' <summary>Converts an absolute length to another absolute unit.</summary>
         Public Function ConvertUnit(ByVal target As UnitTypeEnum) As Double
             If TwipsPer(m_Type) = 0 OrElse TwipsPer(target) = 0 Then
