@@ -27,6 +27,7 @@ Namespace Win.C1Preview
         Private ReadOnly m_Owner As C1PrintPreviewControl
         Private ReadOnly m_StatusLabel As ToolStripStatusLabel
         Private m_ZoomMode As ZoomModeEnum = ZoomModeEnum.ActualSize
+        Private m_Dpi As SizeF
         Public Property IntegrateExternalTools As Boolean
         Public Property MouseMode As MouseModeEnum
         Public Property ShowPrintableArea As Boolean
@@ -67,19 +68,25 @@ Namespace Win.C1Preview
             End Set
         End Property
 
+        ''' <summary>The screen's resolution, read once: painting asks for it for every page.</summary>
+        Private Function Dpi() As SizeF
+            If m_Dpi.IsEmpty Then
+                Using g As Graphics = CreateGraphics()
+                    m_Dpi = New SizeF(g.DpiX, g.DpiY)
+                End Using
+            End If
+            Return m_Dpi
+        End Function
+
         Public ReadOnly Property DpiX() As Single
             Get
-                Using g As Graphics = CreateGraphics()
-                    Return g.DpiX
-                End Using
+                Return Dpi().Width
             End Get
         End Property
 
         Public ReadOnly Property DpiY() As Single
             Get
-                Using g As Graphics = CreateGraphics()
-                    Return g.DpiY
-                End Using
+                Return Dpi().Height
             End Get
         End Property
 
