@@ -77,14 +77,21 @@ Public Class DocumentTests
         Assert.Greater(m_Canvas("x"), 0)
     End Sub
 
-    <Test>
-    Public Sub HeaderAndFooterComeWithTheLayoutChange()
+    ''' <summary>A paragraph, then a second canvas with a header and footer and a paragraph of its own, generated.</summary>
+    Private Function SecondCanvas(ByVal columns As Integer, ByVal landscape As Boolean, ByVal newPage As Boolean) As S1RenderCanvas
         m_Canvas.Paragraph("before")
         Dim second As New S1RenderCanvas(m_Doc)
         m_Doc.Body.Children.Add(second)
-        Dim text As RenderObject = second.Paragraph("after")
-        second.SetPageHeaderFooter("Left|Middle|Right", "a|b|c", m_Doc.Style, 2, True, True)
+        second.Paragraph("after")
+        second.SetPageHeaderFooter("Left|Middle|Right", "a|b|c", m_Doc.Style, columns, landscape, newPage)
         m_Doc.Generate()
+        Return second
+    End Function
+
+    <Test>
+    Public Sub HeaderAndFooterComeWithTheLayoutChange()
+        Dim second As S1RenderCanvas = SecondCanvas(2, True, True)
+        Dim text As RenderObject = second.Children(0)
         Dim layout As PageLayout = CType(second.LayoutChangeBefore, LayoutChangeNewPage).PageLayout
         Dim header As RenderTable = CType(layout.PageHeader, RenderTable)
         Assert.AreEqual("Middle", header.Cells(0, 1).Text)
@@ -100,14 +107,9 @@ Public Class DocumentTests
 
     <Test>
     Public Sub ALayoutChangeWithoutANewPageKeepsThePage()
-        m_Canvas.Paragraph("before")
-        Dim second As New S1RenderCanvas(m_Doc)
-        m_Doc.Body.Children.Add(second)
-        Dim text As RenderObject = second.Paragraph("after")
-        second.SetPageHeaderFooter("Left|Middle|Right", "a|b|c", m_Doc.Style, 0, False, False)
-        m_Doc.Generate()
+        Dim second As S1RenderCanvas = SecondCanvas(0, False, False)
         Assert.IsInstanceOf(Of LayoutChangeNoBreak)(second.LayoutChangeBefore)
-        Assert.AreEqual(0, text.Fragments(0).PageIndex)
+        Assert.AreEqual(0, second.Children(0).Fragments(0).PageIndex)
     End Sub
 
     <Test>
