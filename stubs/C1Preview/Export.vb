@@ -198,8 +198,10 @@ Namespace C1Preview.Forms
                 pd.DefaultPageSettings = pageSettings
                 AddHandler pd.PrintPage,
                     Sub(sender As Object, e As PrintPageEventArgs)
-                        e.Graphics.PageUnit = GraphicsUnit.Display
-                        e.Graphics.ScaleTransform(100.0F / 1440, 100.0F / 1440)
+                        ' Mono hands the same Graphics to every page, with the last page's transform.
+                        e.Graphics.ResetTransform()
+                        e.Graphics.PageUnit = GraphicsUnit.Point
+                        e.Graphics.ScaleTransform(1.0F / 20, 1.0F / 20)
                         doc.PaintPage(e.Graphics, page - 1)
                         manager.OnLongOperation((page - first + 1) / (last - first + 1))
                         page += 1
