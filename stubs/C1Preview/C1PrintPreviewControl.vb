@@ -131,6 +131,14 @@ Namespace Win.C1Preview
             Return New RectangleF(o.X + rect.X * z, o.Y + rect.Y * z, rect.Width * z, rect.Height * z)
         End Function
 
+        ''' <summary>Scrolls so that a fragment's top is in view, unless it is already.</summary>
+        Friend Sub ScrollIntoView(ByVal f As RenderFragment)
+            Dim b As RectangleD = f.TwipsBounds
+            Dim r As RectangleF = DocumentToClient(f.PageIndex, New RectangleF(CSng(b.X) * DpiX / 1440, CSng(b.Y) * DpiY / 1440, CSng(b.Width) * DpiX / 1440, CSng(b.Height) * DpiY / 1440))
+            If r.Top >= 0 AndAlso r.Bottom <= ClientSize.Height Then Return
+            AutoScrollPosition = New Point(-AutoScrollPosition.X, CInt(r.Top - AutoScrollPosition.Y - Gap))
+        End Sub
+
         Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
             Dim pages As List(Of Page) = Me.Pages()
             Dim z As Single = Zoom()
@@ -161,6 +169,14 @@ Namespace Win.C1Preview
     Public Class C1PreviewOutlineView
         Inherits TreeView
         Public Property ExpandTree As Boolean
+        Friend Pane As C1PreviewPane
+
+        ''' <summary>Brings the chosen entry's first fragment into view, then tells the handlers.</summary>
+        Protected Overrides Sub OnAfterSelect(ByVal e As TreeViewEventArgs)
+            Dim entry As OutlineNode = TryCast(e.Node.Tag, OutlineNode)
+            If entry IsNot Nothing AndAlso entry.Location IsNot Nothing AndAlso entry.Location.Fragments.Count > 0 Then Pane.ScrollIntoView(entry.Location.Fragments(0))
+            MyBase.OnAfterSelect(e)
+        End Sub
 
         Friend Sub Fill(ByVal doc As C1PrintDocument)
             Nodes.Clear()
@@ -244,6 +260,7 @@ Namespace Win.C1Preview
             m_StatusBar.Items.Add(label)
             m_Pane = New C1PreviewPane(Me, label) With {.Dock = DockStyle.Fill}
             m_OutlineView.Dock = DockStyle.Fill
+            m_OutlineView.Pane = m_Pane
             m_ThumbnailView.Dock = DockStyle.Fill
             m_Navigation.TabPages.Add(New TabPage("Pages"))
             m_Navigation.TabPages.Add(New TabPage("Outline"))
