@@ -133,8 +133,7 @@ Namespace Win.C1Preview
 
         ''' <summary>Scrolls so that a fragment's top is in view, unless it is already.</summary>
         Friend Sub ScrollIntoView(ByVal f As RenderFragment)
-            Dim b As RectangleD = f.TwipsBounds
-            Dim r As RectangleF = DocumentToClient(f.PageIndex, New RectangleF(CSng(b.X) * DpiX / 1440, CSng(b.Y) * DpiY / 1440, CSng(b.Width) * DpiX / 1440, CSng(b.Height) * DpiY / 1440))
+            Dim r As RectangleF = DocumentToClient(f.PageIndex, f.Document.FromRU(f.Bounds, UnitTypeEnum.Pixel, DpiX, DpiY).ToRectangleF())
             If r.Top >= 0 AndAlso r.Bottom <= ClientSize.Height Then Return
             AutoScrollPosition = New Point(-AutoScrollPosition.X, CInt(r.Top - AutoScrollPosition.Y - Gap))
         End Sub
