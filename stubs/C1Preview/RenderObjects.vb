@@ -56,7 +56,8 @@ Namespace C1Preview
             Dim doc As C1PrintDocument = Document
             Dim avail As Double = If(doc Is Nothing, 1440 * 8, doc.BodyWidth)
             Dim defUnit As UnitTypeEnum = If(doc Is Nothing, UnitTypeEnum.Twips, doc.DefaultUnit)
-            Dim size As SizeD = Measure(avail, defUnit)
+            ' "auto" leaves text its own one-line width: it is measured in a box as wide as it needs.
+            Dim size As SizeD = Measure(If(width.IsAuto AndAlso TypeOf Me Is RenderText, Double.MaxValue, avail), defUnit)
             If Not width.IsAuto Then size.Width = width.ToTwips(avail, 0, defUnit)
             If Not height.IsAuto Then size.Height = height.ToTwips(avail, 0, defUnit)
             Return size
@@ -203,13 +204,45 @@ Namespace C1Preview
             Me.Style.Parent = style
         End Sub
 
+        ''' <summary>The text's lines: broken between words at the given width (twips) while its style wraps, else one.</summary>
+        Private Function WrappedLines(ByVal width As Double) As List(Of String)
+            Dim result As New List(Of String)
+            Dim line As String = Nothing
+            ' A twip of slack: the layout's width (Double) and the paint box's (Single) give the same lines.
+            For Each word As String In If(Text, "").Split(" "c)
+                Dim joined As String = If(line Is Nothing, word, line & " " & word)
+                If line IsNot Nothing AndAlso Style.WordWrap AndAlso Style.TextAngle <> 90 AndAlso MeasureText(joined, Style).Width > width + 1 Then
+                    result.Add(line)
+                    line = word
+                Else
+                    line = joined
+                End If
+            Next
+            result.Add(line)
+            Return result
+        End Function
+
         Friend Overrides Function Measure(ByVal availWidth As Double, ByVal defUnit As UnitTypeEnum) As SizeD
             Dim size As SizeD = MeasureText(Text, Style)
+            Dim count As Integer = WrappedLines(availWidth - PadWidth(defUnit)).Count
+            If count > 1 Then size = New SizeD(availWidth - PadWidth(defUnit), size.Height * count)
             Return New SizeD(size.Width + PadWidth(defUnit), size.Height + PadHeight(defUnit))
         End Function
 
         Friend Overrides Sub Paint(ByVal g As Graphics, ByVal box As RectangleF, ByVal defUnit As UnitTypeEnum)
-            DrawText(g, Text, Style, box)
+            Dim state As Drawing2D.GraphicsState = g.Save()
+            ' Text that doesn't wrap is cut at its box's right edge, not drawn over what stands beside it.
+            If Not Style.WordWrap AndAlso Style.TextAngle <> 90 Then g.IntersectClip(New RectangleF(box.X, box.Y - box.Height, box.Width, box.Height * 3))
+            Dim lines As List(Of String) = WrappedLines(box.Width)
+            If lines.Count = 1 Then
+                DrawText(g, Text, Style, box)
+            Else
+                Dim lineHeight As Single = CSng(MeasureText("", Style).Height)
+                For i As Integer = 0 To lines.Count - 1
+                    DrawText(g, lines(i), Style, New RectangleF(box.X, box.Y + i * lineHeight, box.Width, lineHeight))
+                Next
+            End If
+            g.Restore(state)
         End Sub
 
         Friend Overrides ReadOnly Property PlainText() As String
