@@ -207,11 +207,15 @@ Namespace C1Preview
         ''' <summary>The text's lines: broken between words at the given width (twips) while its style wraps, else one.</summary>
         Private Function WrappedLines(ByVal width As Double) As List(Of String)
             Dim result As New List(Of String)
+            If Not Style.WordWrap OrElse Style.TextAngle = 90 Then
+                result.Add(Text)
+                Return result
+            End If
             Dim line As String = Nothing
-            ' A twip of slack: the layout's width (Double) and the paint box's (Single) give the same lines.
             For Each word As String In If(Text, "").Split(" "c)
                 Dim joined As String = If(line Is Nothing, word, line & " " & word)
-                If line IsNot Nothing AndAlso Style.WordWrap AndAlso Style.TextAngle <> 90 AndAlso MeasureText(joined, Style).Width > width + 1 Then
+                ' A twip of slack: the layout's width (Double) and the paint box's (Single) give the same lines.
+                If line IsNot Nothing AndAlso MeasureText(joined, Style).Width > width + 1 Then
                     result.Add(line)
                     line = word
                 Else
