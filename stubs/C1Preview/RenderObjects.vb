@@ -109,15 +109,22 @@ Namespace C1Preview
             End If
             Dim f As New StringFormat(StringFormat.GenericTypographic)
             f.FormatFlags = f.FormatFlags Or StringFormatFlags.MeasureTrailingSpaces
-            Dim size As SizeF = g.MeasureString(text, style.Font, PointF.Empty, f)
+            Dim size As SizeF
+            Using worldFont As Font = TwipsFont(style)
+                size = g.MeasureString(text, worldFont, PointF.Empty, f)
+            End Using
             Dim height As Double = style.Font.GetHeight(g) * 20 * style.LineSpacing / 100
-            If style.TextAngle = 90 Then Return New SizeD(height, size.Width * 20)
-            Return New SizeD(size.Width * 20, height)
+            If style.TextAngle = 90 Then Return New SizeD(height, size.Width)
+            Return New SizeD(size.Width, height)
+        End Function
+
+        ''' <summary>The style's font sized in world units of a twip, as text is measured and drawn.</summary>
+        Private Shared Function TwipsFont(ByVal style As Style) As Font
+            Return New Font(style.Font.FontFamily, style.Font.SizeInPoints * 20, style.Font.Style, GraphicsUnit.World)
         End Function
 
         Friend Shared Sub DrawText(ByVal g As Graphics, ByVal text As String, ByVal style As Style, ByVal box As RectangleF)
-            Dim font As Font = style.Font
-            Using worldFont As New Font(font.FontFamily, font.SizeInPoints * 20, font.Style, GraphicsUnit.World), brush As New SolidBrush(style.TextColor)
+            Using worldFont As Font = TwipsFont(style), brush As New SolidBrush(style.TextColor)
                 Dim f As New StringFormat(StringFormat.GenericTypographic)
                 f.FormatFlags = f.FormatFlags Or StringFormatFlags.MeasureTrailingSpaces Or StringFormatFlags.NoWrap
                 f.Alignment = If(style.TextAlignHorz = AlignHorzEnum.Center, StringAlignment.Center, If(style.TextAlignHorz = AlignHorzEnum.Right, StringAlignment.Far, StringAlignment.Near))
