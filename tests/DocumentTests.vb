@@ -136,11 +136,13 @@ Public Class DocumentTests
         grid.ColumnFormats("<30|^20|>50")
         grid.ColumnHeadings("Name|Qty|Price")
         grid.FillCells("pen|2|1.50" & vbLf & "ink|1|4.00")
+        grid.FillCells("", "3", "0.75")
         grid.BorderColor = Color.Blue
         m_Doc.Generate()
         Assert.AreEqual("Qty", grid.Cells(0, 1).Text)
         Assert.AreEqual("pen|2|1.50", String.Join("|", grid.Cells(1, 0).Text, grid.Cells(1, 1).Text, grid.Cells(1, 2).Text))
         Assert.AreEqual("ink|1|4.00", String.Join("|", grid.Cells(2, 0).Text, grid.Cells(2, 1).Text, grid.Cells(2, 2).Text))
+        Assert.AreEqual("|3|0.75", String.Join("|", grid.Cells(3, 0).Text, grid.Cells(3, 1).Text, grid.Cells(3, 2).Text))
         Dim name As RectangleD = Bounds(grid.Cells(2, 0).RenderObject), price As RectangleD = Bounds(grid.Cells(2, 2).RenderObject)
         Assert.AreEqual(5.0 / 3, price.Width / name.Width, 0.01)
         Assert.Greater(price.Y, Bounds(grid.Cells(1, 2).RenderObject).Y)
@@ -156,8 +158,19 @@ Public Class DocumentTests
         Assert.AreEqual("10%|12.5%|20%|30%|5%", String.Join("|", Enumerable.Range(0, 5).Select(Function(i) grid(i).Width.ToString())))
         Assert.IsFalse(grid(2).Style.WordWrap)
         Assert.AreEqual(90, grid(3).Style.TextAngle)
-        Assert.AreEqual(AlignVertEnum.Top, grid(4).Style.TextAlignVert)
+        Assert.AreEqual(AlignVertEnum.Bottom, grid(4).Style.TextAlignVert)
         Assert.AreEqual(1, grid.Rows.Count)
+    End Sub
+
+    <Test>
+    Public Sub AnotherColumnSeparatorSplitsFormatsAndTextsAndKeepsBlankParts()
+        Dim grid As S1RenderGrid = NewGrid()
+        grid.ColumnSeparator = ";"c
+        grid.ColumnFormats("^", ">25")
+        grid.FillCells("a;b")
+        grid.AppendCellText("", "c")
+        Assert.AreEqual("auto|25%", grid(0).Width.ToString() & "|" & grid(1).Width.ToString())
+        Assert.AreEqual("a|b||c", String.Join("|", Enumerable.Range(0, 4).Select(Function(i) grid.Cells(1, i).Text)))
     End Sub
 
     <Test>
@@ -204,9 +217,9 @@ Public Class DocumentTests
         grid.FillCells("a|b" & vbLf & "c|d")
         grid.InsertRow()
         Assert.AreEqual(3, grid.Rows.Count)
-        Assert.AreEqual(3, grid.CurrentRowIndex)
+        Assert.AreEqual(2, grid.CurrentRowIndex)
         Assert.AreEqual(0, grid.CurrentColumnIndex)
-        Assert.AreEqual("c", grid.Cells(2, 0).Text)
+        Assert.AreEqual("c", grid.Cells(1, 0).Text)
     End Sub
 
     <TestCase("abc", "cba"), TestCase("a", "a"), TestCase("", "")>

@@ -86,18 +86,9 @@ Public Class S1RenderGrid
         MyBase.Cells(m_CurrentRowIndex, Column).CellStyle.WordWrap = WordWrap
     End Sub
     Sub ColumnFormats(ByVal ParamArray args() As String)
-        Dim strfirst As String = ""
-        For Each str As String In args
-            ' Only an empty value in first place is dropped. ("", "a", "b") gives "a|b", which
-            ' moves "a" into column 0.
-            If strfirst = "" Then
-                strfirst = str
-            Else
-                ' Joins with a literal "|", while the string overload splits on ColumnSeparator.
-                ' This overload therefore expects the default separator.
-                strfirst = strfirst & "|" & str
-            End If
-        Next
+        ' Joins with ColumnSeparator, which the string overload splits on. An empty part keeps its
+        ' place, so ("", "a") leaves column 0 without a format.
+        Dim strfirst As String = String.Join(m_ColumnSeparator, args)
 
         ColumnFormats(strfirst)
 
@@ -134,6 +125,8 @@ Public Class S1RenderGrid
             strColFormat = arrColumnWidths(iCol)
             CurStyle = Me.Cols(iCol).Style
             strWidth = ""
+            ' Every column starts top-aligned, and + or _ below can change that.
+            CurStyle.TextAlignVert = C1.C1Preview.AlignVertEnum.Top
             Dim iIndex As Integer
             For iIndex = 0 To strColFormat.Length - 1
                 c = strColFormat.Chars(iIndex)
@@ -163,14 +156,14 @@ Public Class S1RenderGrid
                         strWidth = strWidth & c
                 End Select
             Next
-            ' This runs after the character loop, so every column ends up top-aligned whatever +
-            ' or _ chose.
-            CurStyle.TextAlignVert = C1.C1Preview.AlignVertEnum.Top
-            ' Widths are always percentages: "30" becomes "30%", and "12.5%" is kept as it is.
-            If Not strWidth.EndsWith("%") Then
-                strWidth = strWidth & "%"
+            ' Widths are always percentages: "30" becomes "30%", and "12.5%" is kept as it is. A
+            ' part with no width leaves the column's width as it is.
+            If strWidth <> "" Then
+                If Not strWidth.EndsWith("%") Then
+                    strWidth = strWidth & "%"
+                End If
+                Cols(iCol).Width = strWidth
             End If
-            Cols(iCol).Width = strWidth
 
         Next
     End Sub
@@ -180,14 +173,7 @@ Public Class S1RenderGrid
     ''' </summary>
     Public Sub ColumnHeadings(ByVal ParamArray args() As String)
 
-        Dim strfirst As String = ""
-        For Each str As String In args
-            If strfirst = "" Then
-                strfirst = str
-            Else
-                strfirst = strfirst & m_ColumnSeparator & str
-            End If
-        Next
+        Dim strfirst As String = String.Join(m_ColumnSeparator, args)
 
         ColumnHeadings(strfirst)
     End Sub
@@ -248,34 +234,26 @@ Public Class S1RenderGrid
     End Sub
     Sub FillCells(ByVal ParamArray args() As String)
 
-        Dim strfirst As String = ""
-        For Each str As String In args
-            If strfirst = "" Then
-                strfirst = str
-            Else
-                strfirst = strfirst & m_ColumnSeparator & str
-            End If
-        Next
+        Dim strfirst As String = String.Join(m_ColumnSeparator, args)
 
         FillCells(strfirst)
     End Sub
     ' special fucntions
     ' fill cells from first cell with columns separated by separator and rings separted by ringseparator
     Sub FillCells(ByVal Data As String)
-        ' Writing starts at Rows.Count, below every existing row. One row is written per
-        ' RowSeparator-delimited part.
+        ' Writing starts at Rows.Count, below every existing row, in column 0. One row is written
+        ' per RowSeparator-delimited part.
         Dim ringCells() As String = Data.Split(m_RowSeparator)
         Dim rowCells() As String
         Dim lngRowIndex As Integer
         Dim lngColumnIndex As Integer
         ' find starting row
         Dim lngStartRow As Integer = MyBase.Rows.Count
-        Dim lngStartColumn As Integer = CurrentColumnIndex
         Dim r As C1.C1Preview.RenderText
 
         For lngRowIndex = lngStartRow To lngStartRow + ringCells.Length - 1
-            rowCells = ringCells(lngRowIndex - lngStartRow).Split("|"c)
-            For lngColumnIndex = lngStartColumn To rowCells.Length - 1
+            rowCells = ringCells(lngRowIndex - lngStartRow).Split(m_ColumnSeparator)
+            For lngColumnIndex = 0 To rowCells.Length - 1
                 r = New RenderText(rowCells(lngColumnIndex), Me.TextStyle)
                 If Me.Cells(lngRowIndex, lngColumnIndex).Style.TextAlignHorz = C1.C1Preview.AlignHorzEnum.Left Then
                     r.Style.Padding.Left = "2pt"
@@ -295,16 +273,9 @@ Public Class S1RenderGrid
     ''' per part. Empty input still writes one empty cell, so the result is never Nothing.
     ''' </summary>
     Function AppendCellText(ByVal ParamArray Texts() As String) As C1.C1Preview.RenderObject
-        Dim strfirst As String = ""
-        For Each str As String In Texts
-            If strfirst = "" Then
-                strfirst = str
-            Else
-                strfirst = strfirst & m_ColumnSeparator & str
-            End If
-        Next
+        Dim strfirst As String = String.Join(m_ColumnSeparator, Texts)
 
-        Dim rowCells() As String = strfirst.Split("|"c)
+        Dim rowCells() As String = strfirst.Split(m_ColumnSeparator)
         Dim lngColumnIndex As Integer
         ' find starting row
         Dim lngStartRow As Integer = MyBase.Rows.Count
@@ -333,10 +304,10 @@ Public Class S1RenderGrid
         CurrentColumnIndex = CurrentColumnIndex + 1
     End Sub
     Sub InsertRow()
-        Dim lngRowIndex As Integer = Me.Rows.Count - 1
+        Dim lngRowIndex As Integer = Me.Rows.Count
         MyBase.Rows.Insert(lngRowIndex, 1)
-        m_CurrentRowIndex = MyBase.Rows.Count
-        MyBase.Rows(m_CurrentColumnIndex).CanSplit = True
+        m_CurrentRowIndex = lngRowIndex
+        MyBase.Rows(m_CurrentRowIndex).CanSplit = True
         ' The next Append call starts from the row's first cell.
         m_CurrentColumnIndex = 0
     End Sub
