@@ -112,7 +112,6 @@ Public Class SourceCodeTests
     <Test>
     Public Sub NewPageAndStartOnNewPageBreakThePage()
         Dim first As RenderObject = Line(1, "first")
-        m_Listing.Flush()
         m_Listing.NewPage()
         Dim second As RenderObject = Line(2, "second")
         m_Listing.RenderLineNumber(3)

@@ -97,8 +97,8 @@ Public Class S1RenderSourceCode
             ' height.
             lDoc = New S1PrintDocument
 
-            ' False leaves the working row index unchanged. The call still recomputes IndentWidth
-            ' and clears isClosedOutline.
+            ' False leaves the working row index and isClosedOutline unchanged. The call still
+            ' recomputes IndentWidth.
             rtTemp = CreateLinesTable(False)
             dWidth = 0
             dHeight = 0
@@ -313,10 +313,9 @@ Public Class S1RenderSourceCode
             ' This is the leftover width. Example: 8460 - 300 * 28 = 60 twips.
             form = _textWidth - (IndentWidth * _indentWidth)
 
-            Me.isClosedOutline = False
-
             If reset Then
                 Me.m_CurrentTableRowIndex = 0
+                Me.isClosedOutline = False
             End If
             ' The table starts empty, and each Cols(j) reference below defines column j. Layout: 0
             ' line number, 1 outline marker, 2.._indentWidth indent, then the leftover column,
@@ -362,7 +361,7 @@ Public Class S1RenderSourceCode
         Dim leadingSpaces As String = ""
 
         For lcounter = 1 To Line.Length
-            If Not Mid(m_rpText.Text, lcounter, 1) = " " Then
+            If Not Mid(Line, lcounter, 1) = " " Then
                 Exit For
             End If
         Next
@@ -641,8 +640,10 @@ Public Class S1RenderSourceCode
         Const THIS_PROC As String = ""
         Try
             basPrintPreviewMain.g_objTrace.SetContext(COMPONENT_NAME, "NewPage", "")
-            ' The page break is added only once the row index has passed zero.
+            ' The page break is added only once the row index has passed zero. The working table
+            ' goes on the canvas first, so its rows stay before the break.
             If m_CurrentTableRowIndex > 0 Then
+                Me.Flush()
                 Dim myRenderEmpty As New RenderEmpty
                 myRenderEmpty.BreakBefore = BreakEnum.Page
                 m_Canvas.Children.Add(myRenderEmpty)
@@ -792,11 +793,11 @@ Public Class S1RenderSourceCode
             ' Only multiples of LineNumberIncrement get a number, and other rows get empty text.
             ' An increment of 0 makes Mod throw, which reaches ShowError.
             If ((LineNumber Mod LineNumberIncrement) = 0) Then
-                ' Numbers are padded to at least five digits, for example 42 becomes "00042".
-                ' Numbers above 99999 print more digits.
-                m_tcLineNumber.RenderObject = New RenderText(LineNumber.ToString("00000"), m_LineNumberStyle)
-                ' The column is sized to six zeros, one digit wider than the padded number.
-                m_rtLines.Cols(0).Width = New Unit(CalcText("000000", m_LineNumberStyle), UnitTypeEnum.Twips)
+                ' Numbers are padded to at least LineNumberDigits digits, for example 42 becomes
+                ' "00042" with the default five. Larger numbers print more digits.
+                m_tcLineNumber.RenderObject = New RenderText(LineNumber.ToString("".PadLeft(m_LineNumberDigits, "0"c)), m_LineNumberStyle)
+                ' The column is sized to one zero more than the padded number.
+                m_rtLines.Cols(0).Width = New Unit(CalcText("".PadLeft(m_LineNumberDigits + 1, "0"c), m_LineNumberStyle), UnitTypeEnum.Twips)
             Else
                 m_tcLineNumber.RenderObject = New RenderText("", m_LineNumberStyle)
             End If
