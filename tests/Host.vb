@@ -31,8 +31,8 @@ Public Module Host
         Return canvas
     End Function
 
-    ''' <summary>Once the next dialog shows, hands it to the user; a dialog left open is cancelled.</summary>
-    Public Sub WhenDialogShows(ByVal user As Action(Of Form))
+    ''' <summary>Once the next dialog shows, hands it to the user; a dialog left open is cancelled. Stop the timer returned to stop waiting.</summary>
+    Public Function WhenDialogShows(ByVal user As Action(Of Form)) As Timer
         Dim t As New Timer With {.Interval = 300}
         AddHandler t.Tick,
             Sub()
@@ -46,7 +46,8 @@ Public Module Host
                 If dialog.DialogResult = DialogResult.None Then dialog.DialogResult = DialogResult.Cancel
             End Sub
         t.Start()
-    End Sub
+        Return t
+    End Function
 
     Public Function Find(Of T As Control)(ByVal dialog As Control, ByVal text As String) As T
         For Each c As Control In dialog.Controls

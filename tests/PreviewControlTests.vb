@@ -51,8 +51,13 @@ Public Class PreviewControlTests
     Public Sub PrintSendsTheChosenPagesToThePrinter()
         RenderPages(m_Preview.Document, 4)
         m_Preview.ShowDocument()
-        WhenDialogShows(Sub(dialog) PrintPages(dialog, 2, 3))
+        Dim offered As String = Nothing
+        WhenDialogShows(Sub(dialog)
+                            offered = String.Join("-", All(Of TextBox)(Find(Of GroupBox)(dialog, "Print range")).Select(Function(t) t.Text))
+                            PrintPages(dialog, 2, 3)
+                        End Sub)
         m_Preview.Print("", True)
+        Assert.AreEqual("1-4", offered)
         Assert.AreEqual(2, m_Progress)
     End Sub
 
@@ -101,6 +106,22 @@ Public Class PreviewControlTests
         StringAssert.Contains(copy.Replace("Copy", "Edit"), text)
         StringAssert.Contains(print, text)
         StringAssert.Contains(password, text)
+    End Sub
+
+    <Test>
+    Public Sub AFailedSaveIsShown()
+        RenderPages(m_Preview.Document, 1)
+        m_Preview.ShowDocument()
+        Dim shown As String = Nothing
+        Dim errorShown As Timer = Nothing
+        WhenDialogShows(Sub(dialog)
+                            errorShown = WhenDialogShows(Sub(f) shown = f.Name & ": " & All(Of TextBox)(f)(0).Text)
+                            SaveAs(dialog, "/proc/preview-test.pdf", 1)
+                        End Sub)
+        m_Preview.Save("")
+        errorShown.Stop()
+        StringAssert.StartsWith("frmError: ", shown)
+        StringAssert.Contains("preview-test.pdf", shown)
     End Sub
 
     <Test>

@@ -164,8 +164,7 @@ Public Class S1PrintPreviewControl
             Dim objPrinterSettings As New System.Drawing.Printing.PrinterSettings
             '' Defines dialogue box
             Dim printdialog As New System.Windows.Forms.PrintDialog
-            ' PM prints m_PrintDocument, not PD. PD only serves to supply page bounds for the
-            ' dialog.
+            ' PM prints m_PrintDocument, and the dialog's page bounds come from it too.
             Dim PM As New C1.C1Preview.C1PrintManager
             AddHandler PM.LongOperation, AddressOf pm_LongOperation
             Dim PD As New System.Drawing.Printing.PrintDocument
@@ -173,8 +172,8 @@ Public Class S1PrintPreviewControl
             Dim endPage As Integer = 3
 
             PD.PrinterSettings = New System.Drawing.Printing.PrinterSettings
-            printdialog.PrinterSettings.MinimumPage = C1.C1Preview.Export.ExportUtil.GetMinPageNumber(PD)
-            printdialog.PrinterSettings.MaximumPage = C1.C1Preview.Export.ExportUtil.GetMaxPageNumber(PD)
+            printdialog.PrinterSettings.MinimumPage = C1.C1Preview.Export.ExportUtil.GetMinPageNumber(Me.m_PrintDocument)
+            printdialog.PrinterSettings.MaximumPage = C1.C1Preview.Export.ExportUtil.GetMaxPageNumber(Me.m_PrintDocument)
 
             ' A FromPage of 0 means no start was set, so it defaults to the minimum page. Any
             ' other value is raised to at least the minimum. For example, with Min 1 and FromPage
@@ -232,6 +231,7 @@ Public Class S1PrintPreviewControl
                 C1.C1Preview.Forms.ProgressForm.DoPrint(PM, printdialog.PrinterSettings, printdialog.PrinterSettings.DefaultPageSettings)
             End If
         Catch ex As Exception
+            ShowError(ex, "Print")
         End Try
     End Sub
 
@@ -311,6 +311,7 @@ Public Class S1PrintPreviewControl
 
         Catch ex As Exception
             C1PrintPreviewControl.PreviewPane.Cursor = Cursors.Default
+            ShowError(ex, s_ErrorSource)
         End Try
 
     End Sub

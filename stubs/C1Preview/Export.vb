@@ -166,13 +166,14 @@ Namespace C1Preview.Export
     End Class
 
     Public NotInheritable Class ExportUtil
-        ''' <summary>The first page number that the print document's printer settings allow.</summary>
-        Public Shared Function GetMinPageNumber(ByVal document As PrintDocument) As Integer
-            Return document.PrinterSettings.MinimumPage
+        ''' <summary>The first page number of the generated document: 1, or 0 when it has no pages.</summary>
+        Public Shared Function GetMinPageNumber(ByVal document As Object) As Integer
+            Return Math.Min(1, Output.Generated(document).Pages.Count)
         End Function
 
-        Public Shared Function GetMaxPageNumber(ByVal document As PrintDocument) As Integer
-            Return document.PrinterSettings.MaximumPage
+        ''' <summary>The last page number of the generated document, its page count.</summary>
+        Public Shared Function GetMaxPageNumber(ByVal document As Object) As Integer
+            Return Output.Generated(document).Pages.Count
         End Function
     End Class
 
