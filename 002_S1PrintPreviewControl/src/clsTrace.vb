@@ -18,12 +18,15 @@ Friend Class clsTrace
         System.Diagnostics.Trace.AutoFlush = True
 
         ' The "Trace" and "TraceLevel" switch names are looked up in the application's
-        ' configuration.
-        m_Trace = New System.Diagnostics.BooleanSwitch("Trace", _
-         "Used for tracing procedure calls and exits")
+        ' configuration. The shared switches are made once, so a later instance keeps a run-time
+        ' SetTrace.
+        If m_Trace Is Nothing Then
+            m_Trace = New System.Diagnostics.BooleanSwitch("Trace", _
+             "Used for tracing procedure calls and exits")
 
-        m_TraceLevel = New System.Diagnostics.TraceSwitch("TraceLevel", _
-         "Used for detailed tracing")
+            m_TraceLevel = New System.Diagnostics.TraceSwitch("TraceLevel", _
+             "Used for detailed tracing")
+        End If
 
     End Sub
     Friend Sub SetContext(ByVal Component As String, ByVal Member As String, Optional ByVal Context As String = "")
