@@ -167,11 +167,9 @@ Public Class S1PrintPreviewControl
             ' PM prints m_PrintDocument, and the dialog's page bounds come from it too.
             Dim PM As New C1.C1Preview.C1PrintManager
             AddHandler PM.LongOperation, AddressOf pm_LongOperation
-            Dim PD As New System.Drawing.Printing.PrintDocument
             Dim startPage As Integer = 0
             Dim endPage As Integer = 3
 
-            PD.PrinterSettings = New System.Drawing.Printing.PrinterSettings
             printdialog.PrinterSettings.MinimumPage = C1.C1Preview.Export.ExportUtil.GetMinPageNumber(Me.m_PrintDocument)
             printdialog.PrinterSettings.MaximumPage = C1.C1Preview.Export.ExportUtil.GetMaxPageNumber(Me.m_PrintDocument)
 
