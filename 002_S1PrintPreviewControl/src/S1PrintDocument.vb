@@ -21,7 +21,7 @@ Public Class S1PrintDocument
         ElseIf Value Like "[a-zA-Z]*" Then
             Return Drawing.Color.FromName(Value)
         ElseIf Value.StartsWith("#") Then
-            Return Drawing.ColorTranslator.FromHtml(CStr(Value))
+            Return Drawing.ColorTranslator.FromHtml(Value)
         Else
             ' Any other input falls back to WhiteSmoke rather than raising an error.
             Return Drawing.Color.WhiteSmoke
@@ -47,7 +47,6 @@ Public Class S1PrintDocument
     <System.ComponentModel.Description("Get the list of papersizes supported by the installed current printer.")> _
     Public Function PaperSizes(ByVal PrinterName As String) As Microsoft.VisualBasic.Collection
         Dim coll As New Collection
-        Dim doc As New Drawing.Printing.PrintDocument
         Dim prtset As New Drawing.Printing.PrinterSettings
         Dim psize As Drawing.Printing.PaperSize
 
@@ -175,16 +174,10 @@ Public Class S1PrintDocument
     <System.ComponentModel.Description("Get/set the name of the current printer.")> _
         Public Overloads Property Printer() As String
         Get
-            Dim prtset As Drawing.Printing.PrinterSettings
-
-            prtset = m_PrinterSettings
-            Return prtset.PrinterName
+            Return m_PrinterSettings.PrinterName
         End Get
         Set(ByVal Value As String)
-            Dim prtset As Drawing.Printing.PrinterSettings
-
-            prtset = m_PrinterSettings
-            prtset.PrinterName = Value
+            m_PrinterSettings.PrinterName = Value
         End Set
     End Property
 
