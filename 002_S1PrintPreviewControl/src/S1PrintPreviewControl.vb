@@ -160,8 +160,6 @@ Public Class S1PrintPreviewControl
     Public Sub Print(ByVal Name As String, ByVal ShowPrintSetupDialog As Boolean)
         Try
 
-            '' Defines Printer
-            Dim objPrinterSettings As New System.Drawing.Printing.PrinterSettings
             '' Defines dialogue box
             Dim printdialog As New System.Windows.Forms.PrintDialog
             ' PM prints m_PrintDocument, and the dialog's page bounds come from it too.
@@ -657,13 +655,13 @@ Public Class S1PrintPreviewControl
                     Dim realRectangleOfRoForLineNumberRfParentDocument As C1.C1Preview.RectangleD = roRfLineNumber.Document.FromRU(rectInDocumentLineNoPosition, C1.C1Preview.UnitTypeEnum.Pixel, .DpiX, .DpiY)
 
                     '' Bug 1112 >>>
-                    Dim rangeSelected As RectangleF = CType(.DocumentToClient( _
-                                          roRfUnderMouse.PageIndex, realRectangleOfRoMapedToRfParentDocument.ToRectangleF), RectangleF)
+                    Dim rangeSelected As RectangleF = .DocumentToClient( _
+                                          roRfUnderMouse.PageIndex, realRectangleOfRoMapedToRfParentDocument.ToRectangleF)
                     ' The line-number rectangle is mapped using the page index of the highlighted
                     ' object, not its own page. Its X position is therefore taken as if it sat on
                     ' that same page.
-                    Dim rangeSelectedLineNumber As RectangleF = CType(.DocumentToClient( _
-                                          roRfUnderMouse.PageIndex, realRectangleOfRoForLineNumberRfParentDocument.ToRectangleF), RectangleF)
+                    Dim rangeSelectedLineNumber As RectangleF = .DocumentToClient( _
+                                          roRfUnderMouse.PageIndex, realRectangleOfRoForLineNumberRfParentDocument.ToRectangleF)
                     '' Bug 1112 <<<
 
                     Dim greenBrush As New SolidBrush(Color.Green)
