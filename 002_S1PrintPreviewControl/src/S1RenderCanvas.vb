@@ -20,7 +20,6 @@ Public Class S1RenderCanvas : Inherits RenderArea
 
     <Description("Returns the height a string in twips.")> _
     Function CalcHeight(ByVal Text As String, ByVal TextStyle As C1.C1Preview.Style) As Double
-        Dim f As StringFormat = StringFormat.GenericTypographic
         Dim rt As New RenderText(Text, TextStyle)
         ' The text is measured while attached to the document body and removed straight after, so
         ' the body's children end as they began.
@@ -38,7 +37,6 @@ Public Class S1RenderCanvas : Inherits RenderArea
     ' </summary>
     <Description("Returns the width of a string in twips.")> _
     Function CalcText(ByVal Text As String, ByVal TextStyle As C1.C1Preview.Style) As Double
-        Dim f As StringFormat = StringFormat.GenericTypographic
         ' On failure a message box is shown and the function returns 0.
         Try
             Dim rt As New RenderText(Text, TextStyle)
@@ -46,7 +44,6 @@ Public Class S1RenderCanvas : Inherits RenderArea
             Dim mySize As SizeD
             mySize = rt.CalcSize("auto", "auto")
             m_PrintDocument.Body.Children.Remove(rt)
-            rt = Nothing
             CalcText = mySize.Width
         Catch ex As Exception
             MsgBox("CalcText failed:" & Text & " " & ex.ToString)
@@ -83,9 +80,7 @@ Public Class S1RenderCanvas : Inherits RenderArea
     Function CreatePageHeader(ByVal HeaderText As String, _
                         ByVal style As C1.C1Preview.Style) As C1.C1Preview.RenderTable
 
-        Dim t As New C1.C1Preview.RenderTable(1, 3)
-
-        t = New C1.C1Preview.RenderTable(1, 2)
+        Dim t As New C1.C1Preview.RenderTable(1, 2)
         Dim strParts() As String = HeaderText.Split("|"c)
         If strParts.Length = 3 Then
             t.Cells(0, 0).Text = strParts(0)
@@ -275,7 +270,7 @@ Public Class S1RenderCanvas : Inherits RenderArea
         With t
             .Style.Padding.Top = PaddingTop
             .Style.Padding.Bottom = PaddingBottom
-            .Style.Borders.Bottom = New C1.C1Preview.LineDef(New C1.C1Preview.Unit(CStr(Thickness)), color)
+            .Style.Borders.Bottom = New C1.C1Preview.LineDef(Thickness, color)
         End With
         m_PrintDocument.Body.Children.Add(t)
 
