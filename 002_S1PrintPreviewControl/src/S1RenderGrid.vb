@@ -88,9 +88,9 @@ Public Class S1RenderGrid
     Sub ColumnFormats(ByVal ParamArray args() As String)
         ' Joins with ColumnSeparator, which the string overload splits on. An empty part keeps its
         ' place, so ("", "a") leaves column 0 without a format.
-        Dim strfirst As String = String.Join(m_ColumnSeparator, args)
+        Dim strJoined As String = String.Join(m_ColumnSeparator, args)
 
-        ColumnFormats(strfirst)
+        ColumnFormats(strJoined)
 
     End Sub
     ''' <summary>
@@ -173,9 +173,9 @@ Public Class S1RenderGrid
     ''' </summary>
     Public Sub ColumnHeadings(ByVal ParamArray args() As String)
 
-        Dim strfirst As String = String.Join(m_ColumnSeparator, args)
+        Dim strJoined As String = String.Join(m_ColumnSeparator, args)
 
-        ColumnHeadings(strfirst)
+        ColumnHeadings(strJoined)
     End Sub
     ''' <summary>
     ''' Writes the headings into row 0, one part per column. A leading "^" makes a rotated heading:
@@ -234,16 +234,16 @@ Public Class S1RenderGrid
     End Sub
     Sub FillCells(ByVal ParamArray args() As String)
 
-        Dim strfirst As String = String.Join(m_ColumnSeparator, args)
+        Dim strJoined As String = String.Join(m_ColumnSeparator, args)
 
-        FillCells(strfirst)
+        FillCells(strJoined)
     End Sub
-    ' special fucntions
-    ' fill cells from first cell with columns separated by separator and rings separted by ringseparator
+    ' special functions
+    ' fill cells from first cell with columns separated by separator and rows separated by RowSeparator
     Sub FillCells(ByVal Data As String)
         ' Writing starts at Rows.Count, below every existing row, in column 0. One row is written
         ' per RowSeparator-delimited part.
-        Dim ringCells() As String = Data.Split(m_RowSeparator)
+        Dim rowTexts() As String = Data.Split(m_RowSeparator)
         Dim rowCells() As String
         Dim lngRowIndex As Integer
         Dim lngColumnIndex As Integer
@@ -251,8 +251,8 @@ Public Class S1RenderGrid
         Dim lngStartRow As Integer = MyBase.Rows.Count
         Dim r As C1.C1Preview.RenderText
 
-        For lngRowIndex = lngStartRow To lngStartRow + ringCells.Length - 1
-            rowCells = ringCells(lngRowIndex - lngStartRow).Split(m_ColumnSeparator)
+        For lngRowIndex = lngStartRow To lngStartRow + rowTexts.Length - 1
+            rowCells = rowTexts(lngRowIndex - lngStartRow).Split(m_ColumnSeparator)
             For lngColumnIndex = 0 To rowCells.Length - 1
                 r = New RenderText(rowCells(lngColumnIndex), Me.TextStyle)
                 If Me.Cells(lngRowIndex, lngColumnIndex).Style.TextAlignHorz = C1.C1Preview.AlignHorzEnum.Left Then
@@ -273,12 +273,10 @@ Public Class S1RenderGrid
     ''' per part. Empty input still writes one empty cell, so the result is never Nothing.
     ''' </summary>
     Function AppendCellText(ByVal ParamArray Texts() As String) As C1.C1Preview.RenderObject
-        Dim strfirst As String = String.Join(m_ColumnSeparator, Texts)
+        Dim strJoined As String = String.Join(m_ColumnSeparator, Texts)
 
-        Dim rowCells() As String = strfirst.Split(m_ColumnSeparator)
+        Dim rowCells() As String = strJoined.Split(m_ColumnSeparator)
         Dim lngColumnIndex As Integer
-        ' find starting row
-        Dim lngStartRow As Integer = MyBase.Rows.Count
         Dim r As C1.C1Preview.RenderText = Nothing
 
         For lngColumnIndex = 0 To rowCells.Length - 1
