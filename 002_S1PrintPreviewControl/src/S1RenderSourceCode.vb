@@ -293,10 +293,10 @@ Public Class S1RenderSourceCode
         Dim return_value As New RenderTable()
         Try
             basPrintPreviewMain.g_objTrace.SetContext(COMPONENT_NAME, "CreateLinesTable", "")
-            Dim form As Integer
+            Dim _leftoverWidth As Integer
 
             Dim _textWidth As Integer
-            Dim _indentWidth As Integer
+            Dim _indentColumns As Integer
 
             ' 720 twips is half an inch at 1440 twips per inch.
             m_LineNumberColumnWidth = 720 '.5 inch
@@ -309,16 +309,16 @@ Public Class S1RenderSourceCode
             ' reached.
             IndentWidth = Me.CalcText("".PadLeft(m_IndentSize, "F"c), Me.m_LineNumberStyle)
             ' This is the number of indent columns that fit. Example: 8460 \ 300 = 28.
-            _indentWidth = _textWidth \ IndentWidth
+            _indentColumns = _textWidth \ IndentWidth
             ' This is the leftover width. Example: 8460 - 300 * 28 = 60 twips.
-            form = _textWidth - (IndentWidth * _indentWidth)
+            _leftoverWidth = _textWidth - (IndentWidth * _indentColumns)
 
             If reset Then
                 Me.m_CurrentTableRowIndex = 0
                 Me.isClosedOutline = False
             End If
             ' The table starts empty, and each Cols(j) reference below defines column j. Layout: 0
-            ' line number, 1 outline marker, 2.._indentWidth indent, then the leftover column,
+            ' line number, 1 outline marker, 2.._indentColumns indent, then the leftover column,
             ' then the continuation column.
             With return_value
                 .Style.Spacing.Top = 0
@@ -336,14 +336,14 @@ Public Class S1RenderSourceCode
                 .Cols(1).Width = New Unit(200, UnitTypeEnum.Twips)
 
                 Dim j As Integer
-                For j = 2 To _indentWidth
+                For j = 2 To _indentColumns
                     .Cols(j).Width = New Unit(IndentWidth, UnitTypeEnum.Twips)
                     .Cols(j).SizingMode = TableSizingModeEnum.Fixed
                 Next
-                ' After the loop j is _indentWidth + 1, or 2 when fewer than two indent columns
+                ' After the loop j is _indentColumns + 1, or 2 when fewer than two indent columns
                 ' fit. Example: with 28, columns 29 and 30 get 60 and 180 twips, giving 31
                 ' columns.
-                .Cols(j).Width = New Unit(form, UnitTypeEnum.Twips)
+                .Cols(j).Width = New Unit(_leftoverWidth, UnitTypeEnum.Twips)
                 .Cols(j).SizingMode = TableSizingModeEnum.Fixed
                 .Cols(j + 1).Width = New Unit(LINE_CONTINUATION_COLUMN_WIDTH, UnitTypeEnum.Twips)
                 .Cols(j + 1).SizingMode = TableSizingModeEnum.Fixed
@@ -403,7 +403,7 @@ Public Class S1RenderSourceCode
 
             ' This checks only the new text, not text already in the row. The flag is cleared
             ' again by PreparetNextLine.
-            m_Wrapround = _usedWidth + _textWidth + (m_CharWidth * 1) > Me.AvailablePageWidth
+            m_Wrapround = _usedWidth + _textWidth + m_CharWidth > Me.AvailablePageWidth
 
         Catch ex As Exception
             basPrintPreviewMain.ShowError(ex, THIS_PROC)
@@ -442,25 +442,25 @@ Public Class S1RenderSourceCode
             ' The run overflows when used columns plus the existing and new text plus one
             ' character width exceed the page width. Example: 9360 available, 1700 used, so the
             ' text may take up to 7660 less one character.
-            If _usedWidth + _textWidth + (m_CharWidth * 1) > Me.AvailablePageWidth Then
+            If _usedWidth + _textWidth + m_CharWidth > Me.AvailablePageWidth Then
                 ' The marker goes in the row being left, before NewLine moves the cached cells to
                 ' the next row.
                 m_tcLineContinuationMarker.RenderObject = Me.RenderLineContinuationMarker
 
-                Dim dotCounter As Integer = txtToRender.Length
+                Dim prefixLength As Integer = txtToRender.Length
                 ' The run is split only when it is wider than a third of the remaining width and
                 ' has more than one character. Example: with 7660 remaining, runs up to about 2553
                 ' twips move whole to the next row.
-                If Me.CalcText(txtToRender, style) > ((Me.AvailablePageWidth - _usedWidth) / 3) And dotCounter > 1 Then
+                If Me.CalcText(txtToRender, style) > ((Me.AvailablePageWidth - _usedWidth) / 3) And prefixLength > 1 Then
                     ' Tries the longest prefix first and shortens one character at a time. The
                     ' split can fall inside a word.
-                    While dotCounter > 0
-                        _textWidth = Me.CalcText(_currentText + txtToRender.Substring(0, dotCounter), style)
+                    While prefixLength > 0
+                        _textWidth = Me.CalcText(_currentText + txtToRender.Substring(0, prefixLength), style)
 
                         ' The fit test here uses a strict "<", while the overflow test above uses
                         ' ">".
-                        If _usedWidth + _textWidth + (m_CharWidth * 1) < Me.AvailablePageWidth Then
-                            _newPara = New ParagraphText(txtToRender.Substring(0, dotCounter), style)
+                        If _usedWidth + _textWidth + m_CharWidth < Me.AvailablePageWidth Then
+                            _newPara = New ParagraphText(txtToRender.Substring(0, prefixLength), style)
                             m_rpText.Content.Add(_newPara)
 
                             ' NewLine stores m_rpText in the current row and creates a fresh
@@ -471,15 +471,15 @@ Public Class S1RenderSourceCode
 
                             ' The remainder is trimmed at both ends and given one leading space as
                             ' the continuation indent. The recursive call may split it again.
-                            txtToRender = " " + txtToRender.Substring(dotCounter).Trim()
+                            txtToRender = " " + txtToRender.Substring(prefixLength).Trim()
                             AppendText(txtToRender, style)
 
                             Return m_rpText
                         End If
-                        dotCounter -= 1
+                        prefixLength -= 1
                     End While
                     ' start whole new line
-                    If dotCounter = 0 Then
+                    If prefixLength = 0 Then
                         NewLine()
                         SetCurrentCLineConnectionType()
                         txtToRender = " " + txtToRender
@@ -515,24 +515,19 @@ Public Class S1RenderSourceCode
 
     <System.ComponentModel.Description("Returns the height a string in twips.")> _
     Function CalcHeight(Text As String, TextStyle As Style) As Double
-        Dim lFormat As System.Drawing.StringFormat = StringFormat.GenericTypographic
         Dim MyRenderObject As RenderText
         Dim MySize As SizeD
-        Dim return_value As Double
 
         ' The object is added to the body only for the measurement and removed again.
         MyRenderObject = New RenderText(Text, TextStyle)
         m_PrintDocument.Body.Children.Add(MyRenderObject)
         MySize = MyRenderObject.CalcSize("auto", "auto")
         m_PrintDocument.Body.Children.Remove(MyRenderObject)
-        return_value = MySize.Height
-        MyRenderObject = Nothing
-        Return return_value
+        Return MySize.Height
     End Function
 
     <System.ComponentModel.Description("Returns the width of a string in twips.")> _
     Function CalcText(Text As String, TextStyle As Style) As Double
-        Dim lFormat As System.Drawing.StringFormat = StringFormat.GenericTypographic
         Dim return_value As Double
         Try
             Dim MyRenderObject As RenderText
@@ -545,7 +540,6 @@ Public Class S1RenderSourceCode
 
             Dim MySize As SizeD = MyRenderObject.CalcSize("auto", "auto")
             m_PrintDocument.Body.Children.Remove(MyRenderObject)
-            MyRenderObject = Nothing
             return_value = MySize.Width
         Catch ex As Exception
             MsgBox("CalcText failed:" + Text + " " + ex.ToString)
@@ -917,8 +911,8 @@ Public Class S1RenderSourceCode
         Get
             Return m_AvailablePageWidth
         End Get
-        Set(ByVal porportion As Double)
-            m_AvailablePageWidth = porportion
+        Set(ByVal Value As Double)
+            m_AvailablePageWidth = Value
         End Set
     End Property
 
