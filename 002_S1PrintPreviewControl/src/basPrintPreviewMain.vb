@@ -1,7 +1,4 @@
 Imports System.Runtime.InteropServices
-''' <summary>
-''' Values start at 1, so a variable of this type left at its default of 0 matches no named member.
-''' </summary>
 Public Module basPrintPreviewMain
     Private Const SC_CLOSE As Integer = &HF060
     Private Const MF_ENABLED As Integer = &H0
@@ -9,6 +6,9 @@ Public Module basPrintPreviewMain
     Private Const MF_DISABLED As Integer = &H2
     Public g_Graphics As Graphics
 
+    ''' <summary>
+    ''' Values start at 1, so a variable of this type left at its default of 0 matches no named member.
+    ''' </summary>
     Public Enum LineConnectionType
         None = 1
         Open = 2

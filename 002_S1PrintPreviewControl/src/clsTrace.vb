@@ -48,7 +48,7 @@ Friend Class clsTrace
         If m_Trace.Enabled Then
             ' The line is the current time, then component, two tabs, member, ": " and the
             ' message.
-            m_TraceListener.WriteLine(Now & " " & m_ComponentName & "" & vbTab & vbTab & m_MemberName & ": " & msg)
+            m_TraceListener.WriteLine(Now & " " & m_ComponentName & vbTab & vbTab & m_MemberName & ": " & msg)
             ' Trace.AutoFlush reaches only the listeners in Trace.Listeners, so this one flushes itself.
             m_TraceListener.Flush()
         End If
