@@ -70,8 +70,7 @@ Public Class RegistrationCodeTextBox
     ' Once a code textbox contains 4 characters, pass the focus to the next one
     Private Sub HandleTextChange(ByVal ctl As TextBox, ByVal NextCtl As TextBox)
         If (NextCtl IsNot Nothing) Then
-            ' The value 4 matches the MaxLength of each group box in the designer.
-            If (ctl.Text.Length = 4) Then
+            If (ctl.Text.Length = ctl.MaxLength) Then
                 NextCtl.Focus()
             End If
         End If
