@@ -202,7 +202,11 @@ Namespace C1Preview.Forms
                         ' Mono hands the same Graphics to every page, with the last page's transform.
                         e.Graphics.ResetTransform()
                         e.Graphics.PageUnit = GraphicsUnit.Point
-                        e.Graphics.ScaleTransform(1.0F / 20, 1.0F / 20)
+                        ' A page larger than the paper (bounds in hundredths of an inch, 14.4 twips each) is scaled
+                        ' down, in proportion, to land on it whole.
+                        Dim p As Page = doc.Pages(page - 1)
+                        Dim fit As Double = Math.Min(1, Math.Min(e.PageBounds.Width * 14.4 / p.Width, e.PageBounds.Height * 14.4 / p.Height))
+                        e.Graphics.ScaleTransform(CSng(fit / 20), CSng(fit / 20))
                         doc.PaintPage(e.Graphics, page - 1)
                         manager.OnLongOperation((page - first + 1) / (last - first + 1))
                         page += 1
